@@ -148,7 +148,7 @@ Public Class converter
                 newLine = newLine + "<trkpt "
                 newLine = newLine + "lat=" & Chr(34) & toTime(arrPart(0)) & Chr(34)
                 newLine = newLine + " lon=" & Chr(34) & toTime(arrPart(1)) & Chr(34) & ">"
-                If Form1.cbElev.Checked = True Then Elevation(arrPart(5))
+                If Form1.cbElev.Checked = True Then newLine = newLine + Elevation(arrPart(5))
                 newLine = newLine + "<time>" + toTimeStamp(arrPart(2), arrPart(3)) + "</time></trkpt>" + vbNewLine
             End If
             count = count + 1
@@ -214,9 +214,8 @@ Public Class converter
         Dim stOut As String
         sdate = Microsoft.VisualBasic.Right("000000" & sdate, 6)
         sdout = Microsoft.VisualBasic.Left(sdate, 2) & "-" & Microsoft.VisualBasic.Right(Microsoft.VisualBasic.Left(sdate, 4), 2) & "-" & Microsoft.VisualBasic.Right(sdate, 2)
-        ' Parsing uses the current culture's date settings, so they decide which part is day,
-        ' month and year.
-        temp = DateTime.Parse(sdout)
+        ' Parsed as day-month-year whatever the current culture.
+        temp = DateTime.ParseExact(sdout, "dd-MM-yy", Globalization.CultureInfo.InvariantCulture)
         tempDate = temp.ToString("yyyy-MM-dd")
         ' "93015" becomes "093015", giving 09:30:15 with a Z suffix.
         stime = Microsoft.VisualBasic.Right("0000" & stime, 6)
@@ -226,7 +225,7 @@ Public Class converter
     End Function
 
     Private Function Elevation(ByVal sInput)
-        ' Disabled because OZI no longer weak in the math department
+        ' Negative heights are dropped.
         If sInput < 0 Then Return ""
         ' 1234500 becomes 123.45.
         sInput = sInput / 10000
