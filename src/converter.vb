@@ -185,9 +185,11 @@ Public Class converter
         Dim leftLength As Integer = 2
 
         If sInput.ToString.Length = 7 Then leftLength = 1
+        If sInput.ToString.Length = 9 Then leftLength = 3
         If sInput.ToString.Contains("-") = True Then
             leftLength = 3
             If sInput.ToString.Length = 8 Then leftLength = 2
+            If sInput.ToString.Length = 10 Then leftLength = 4
         End If
 
         Dim iDeg As String = Microsoft.VisualBasic.Left(sInput, leftLength)
@@ -229,7 +231,7 @@ Public Class converter
         If sInput < 0 Then Return ""
         ' 1234500 becomes 123.45.
         sInput = sInput / 10000
-        sInput = "<ele>" & sInput & "</ele>"
+        sInput = "<ele>" & Convert.ToString(sInput, Globalization.CultureInfo.InvariantCulture) & "</ele>"
         Return sInput
     End Function
 End Class
