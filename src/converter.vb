@@ -146,8 +146,8 @@ Public Class converter
             ' break. Fields 0 to 3 must exist, and field 5 when elevation is ticked.
             If arrPart(0).ToString.Length > 0 Then
                 newLine = newLine + "<trkpt "
-                newLine = newLine + "lat=" & Chr(34) & toTime(arrPart(0)) & Chr(34)
-                newLine = newLine + " lon=" & Chr(34) & toTime(arrPart(1)) & Chr(34) & ">"
+                newLine = newLine + "lat=" & Chr(34) & toDegrees(arrPart(0)) & Chr(34)
+                newLine = newLine + " lon=" & Chr(34) & toDegrees(arrPart(1)) & Chr(34) & ">"
                 If Form1.cbElev.Checked = True Then newLine = newLine + Elevation(arrPart(5))
                 newLine = newLine + "<time>" + toTimeStamp(arrPart(2), arrPart(3)) + "</time></trkpt>" + vbNewLine
             End If
@@ -181,7 +181,7 @@ Public Class converter
     ''' Splits degrees from the last six digits of minutes. "59123456" gives 59 and 123456/60*100 =
     ''' 205760, so "59.20576".
     ''' </summary>
-    Private Function toTime(ByVal sInput)
+    Private Function toDegrees(ByVal sInput)
         Dim leftLength As Integer = 2
 
         If sInput.ToString.Length = 7 Then leftLength = 1
