@@ -105,30 +105,30 @@ Public Class converter
         Form1.Text = sForm1text & " stripping lines"
         Dim lines As Array = Split(sInput, vbNewLine)
         Dim sOutput As String = ""
-        Dim butthole As String = ""
+        Dim sKept As String = ""
         Dim ct As Integer = 1
-        For Each jalla In lines
-            If jalla.ToString.Contains("=") = True Then
-                butthole = butthole + jalla + vbNewLine
+        For Each line In lines
+            If line.ToString.Contains("=") = True Then
+                sKept = sKept + line + vbNewLine
             End If
             Form1.Text = ct.ToString & "/" & lines.Length.ToString
             ct = ct + 1
         Next
-        lines = Split(butthole, vbNewLine)
-        butthole = ""
+        lines = Split(sKept, vbNewLine)
+        sKept = ""
 
-        For Each fitte In lines
-            If fitte.ToString.Contains(":") = False Then
-                sOutput = sOutput + fitte + vbNewLine
+        For Each line In lines
+            If line.ToString.Contains(":") = False Then
+                sOutput = sOutput + line + vbNewLine
             End If
 
         Next
 
         lines = Split(sOutput, vbNewLine)
         sOutput = ""
-        For Each asshole In lines
-            If asshole.ToString.Length > 0 Then
-                sOutput = sOutput & Microsoft.VisualBasic.Right(asshole.ToString, asshole.ToString.Length - asshole.ToString.IndexOf("=") - 1) & vbNewLine
+        For Each line In lines
+            If line.ToString.Length > 0 Then
+                sOutput = sOutput & Microsoft.VisualBasic.Right(line.ToString, line.ToString.Length - line.ToString.IndexOf("=") - 1) & vbNewLine
 
             End If
         Next
