@@ -29,20 +29,20 @@ Public Class converter
     End Function
 
     Public Function getDataset()
-        Dim sd As String = ""
+        Dim sOutput As String = ""
         Dim data As New ArrayList()
         Dim accessCmd As OleDbCommand
         Dim objDR As OleDbDataReader
         Dim sSQL As String
-        Dim cmds As OleDbCommand
+        Dim delCmd As OleDbCommand
         ' Lines containing a colon or shorter than 10 characters are treated as garbage and
         ' dropped before reading.
         Dim delSql As String = "DELETE FROM tblData where data LIKE '%:%' OR LEN(data)<10"
 
         Form1.Text = "gsd2gpx converter - deleting garbage lines"
         access.Open()
-        cmds = New OleDbCommand(delSql, access)
-        cmds.ExecuteNonQuery()
+        delCmd = New OleDbCommand(delSql, access)
+        delCmd.ExecuteNonQuery()
 
 
         Form1.Text = "gsd2gpx converter - getting dataset"
@@ -50,10 +50,10 @@ Public Class converter
         accessCmd = New OleDbCommand(sSQL, access)
         objDR = accessCmd.ExecuteReader()
 
-        Dim sdd As Integer = 1
+        Dim total As Integer = 1
         While objDR.Read
             data.Add(objDR(0))
-            sdd = sdd + 1
+            total = total + 1
         End While
         ' The rows are already copied into the list, so the connection can close before the text
         ' is processed.
@@ -61,25 +61,25 @@ Public Class converter
 
         Dim counter As Integer = 1
         For Each itm In data
-            Form1.Text = "gsd2gpx converter - cleaning dataset - " & counter.ToString & "/" & sdd.ToString
+            Form1.Text = "gsd2gpx converter - cleaning dataset - " & counter.ToString & "/" & total.ToString
             If itm.ToString.Length > 0 Then
                 ' Keeps the text after the first "=", e.g. "a=5912.3,..." gives "5912.3,...". With
                 ' no "=", IndexOf is -1 and the whole line is kept.
-                sd = sd & Microsoft.VisualBasic.Right(itm.ToString, itm.ToString.Length - itm.ToString.IndexOf("=") - 1) & vbNewLine
+                sOutput = sOutput & Microsoft.VisualBasic.Right(itm.ToString, itm.ToString.Length - itm.ToString.IndexOf("=") - 1) & vbNewLine
             End If
             counter = counter + 1
         Next
-        Return sd
+        Return sOutput
     End Function
 
     Sub emptyAccessDb()
         Dim sSQL As String = "DELETE from tblData"
-        Dim CMDds As OleDbCommand
+        Dim cmd As OleDbCommand
 
-        CMDds = New OleDbCommand(sSQL, access)
+        cmd = New OleDbCommand(sSQL, access)
 
         access.Open()
-        CMDds.ExecuteNonQuery()
+        cmd.ExecuteNonQuery()
         access.Close()
     End Sub
     Sub addToDB(ByVal input As String)
@@ -91,11 +91,11 @@ Public Class converter
             ' Lines shorter than two characters are never stored.
             If itm.ToString.Length > 1 Then
                 Dim tsql As String = "INSERT INTO tblData VALUES (?)"
-                Dim CMDds As OleDbCommand
-                CMDds = New OleDbCommand(tsql, access)
+                Dim cmd As OleDbCommand
+                cmd = New OleDbCommand(tsql, access)
                 ' OLE DB binds by position to the "?", so the parameter name is ignored.
-                CMDds.Parameters.AddWithValue("@data", itm.ToString)
-                CMDds.ExecuteNonQuery()
+                cmd.Parameters.AddWithValue("@data", itm.ToString)
+                cmd.ExecuteNonQuery()
             End If
             count = count + 1
         Next
