@@ -146,8 +146,8 @@ Public Class converter
             ' break. Fields 0 to 3 must exist, and field 5 when elevation is ticked.
             If arrPart(0).ToString.Length > 0 Then
                 newLine = newLine + "<trkpt "
-                newLine = newLine + "lat=" & Chr(34) & toDegrees(arrPart(0)) & Chr(34)
-                newLine = newLine + " lon=" & Chr(34) & toDegrees(arrPart(1)) & Chr(34) & ">"
+                newLine = newLine + "lat=" & ControlChars.Quote & toDegrees(arrPart(0)) & ControlChars.Quote
+                newLine = newLine + " lon=" & ControlChars.Quote & toDegrees(arrPart(1)) & ControlChars.Quote & ">"
                 If Form1.cbElev.Checked = True Then newLine = newLine + Elevation(arrPart(5))
                 newLine = newLine + "<time>" + toTimeStamp(arrPart(2), arrPart(3)) + "</time></trkpt>" + vbNewLine
             End If
