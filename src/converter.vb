@@ -213,7 +213,6 @@ Public Class converter
         Dim sdout As String
         Dim temp As DateTime
         Dim tempDate As String
-        Dim stOut As String
         sdate = Microsoft.VisualBasic.Right("000000" & sdate, 6)
         sdout = Microsoft.VisualBasic.Left(sdate, 2) & "-" & Microsoft.VisualBasic.Right(Microsoft.VisualBasic.Left(sdate, 4), 2) & "-" & Microsoft.VisualBasic.Right(sdate, 2)
         ' Parsed as day-month-year whatever the current culture.
@@ -221,8 +220,7 @@ Public Class converter
         tempDate = temp.ToString("yyyy-MM-dd")
         ' "93015" becomes "093015", giving 09:30:15 with a Z suffix.
         stime = Microsoft.VisualBasic.Right("0000" & stime, 6)
-        stOut = tempDate & "T" & Microsoft.VisualBasic.Left(stime, 2) & ":" & Microsoft.VisualBasic.Right(Microsoft.VisualBasic.Left(stime, 4), 2) & ":" & Microsoft.VisualBasic.Right(stime, 2) & "Z"
-        Return stOut
+        Return tempDate & "T" & Microsoft.VisualBasic.Left(stime, 2) & ":" & Microsoft.VisualBasic.Right(Microsoft.VisualBasic.Left(stime, 4), 2) & ":" & Microsoft.VisualBasic.Right(stime, 2) & "Z"
 
     End Function
 

@@ -1,5 +1,4 @@
 Imports System
-Imports System.Data.OleDb
 Imports System.IO
 Public Class filesys
 
@@ -11,9 +10,7 @@ Public Class filesys
     End Function
 
     Public Function readInput(ByVal sInputFile As String)
-        Dim sContents As String = ""
         ' Loads the whole file into memory at once.
-        sContents = File.ReadAllText(sInputFile)
-        Return sContents
+        Return File.ReadAllText(sInputFile)
     End Function
 End Class
